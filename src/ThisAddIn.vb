@@ -219,6 +219,7 @@ Public NotInheritable Class ThisAddin
                         End If
                     Else
                         AddLogEntry(e.IP & " Command: RUN - failed - no presentations open")
+                        ConfirmationFlag = True
                     End If
 
 

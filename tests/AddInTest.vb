@@ -34,15 +34,19 @@ Public MustInherit Class AddInTest
     End Property
 
     ''' <summary>
-    ''' Sends one command over UDP and returns the add-in's answer in its log.
+    ''' Sends a command over UDP and returns the add-in's answer in its log.
     ''' </summary>
     Protected Function Send(command As String) As String
+        Return Assert.Single(Send(command, 1))
+    End Function
+
+    Protected Function Send(command As String, answerCount As Integer) As List(Of String)
         Dim logged = Messages.Count
         Using udp As New Net.Sockets.UdpClient
             Dim datagram = Text.Encoding.UTF8.GetBytes(command)
             udp.Send(datagram, datagram.Length, "127.0.0.1", networkListener.UdpPort)
         End Using
-        Return Answers(logged, 1).Single
+        Return Answers(logged, answerCount)
     End Function
 
     ''' <summary>
