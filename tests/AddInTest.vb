@@ -11,6 +11,7 @@ Public MustInherit Class AddInTest
 
     Protected ReadOnly Host As New Microsoft.Office.Interop.PowerPoint.Application
     Protected AddIn As ThisAddin
+    Private ReadOnly commandAnswers As New Concurrent.BlockingCollection(Of String)
 
     Protected Sub New()
         IO.Directory.CreateDirectory("/SHOWS")
@@ -21,6 +22,9 @@ Public MustInherit Class AddInTest
     Protected Sub Start(Optional listening As Boolean = True)
         ThisAddin.Status_Listener_Enabled = listening
         AddIn = CType(AddInLoader.Load(GetType(ThisAddin).Assembly.Location, Host), ThisAddin)
+        AddHandler AddIn.Log.LogChanged, Sub(sender, e)
+                                             If e.NewLogEntry.Message.StartsWith("127.0.0.1 Command") Then commandAnswers.Add(e.NewLogEntry.Message)
+                                         End Sub
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -29,7 +33,7 @@ Public MustInherit Class AddInTest
 
     Protected ReadOnly Property Messages As List(Of String)
         Get
-            Return AddIn.Log.Items.ToArray().Select(Function(entry) entry.Message).ToList
+            Return AddIn.Log.Items.Select(Function(entry) entry.Message).ToList
         End Get
     End Property
 
@@ -41,25 +45,23 @@ Public MustInherit Class AddInTest
     End Function
 
     Protected Function Send(command As String, answerCount As Integer) As List(Of String)
-        Dim logged = Messages.Count
         Using udp As New Net.Sockets.UdpClient
             Dim datagram = Text.Encoding.UTF8.GetBytes(command)
             udp.Send(datagram, datagram.Length, "127.0.0.1", networkListener.UdpPort)
         End Using
-        Return Answers(logged, answerCount)
+        Return Answers(answerCount)
     End Function
 
     ''' <summary>
-    ''' Waits for the next answers to commands logged after the first entries.
+    ''' Waits for the next answers to commands, as the log window follows the log.
     ''' </summary>
-    Protected Function Answers(logged As Integer, count As Integer) As List(Of String)
-        Dim answered = Messages.Skip(logged).Where(Function(m) m.StartsWith("127.0.0.1 Command")).ToList
-        Dim deadline = Now.AddSeconds(10)
-        Do While answered.Count < count AndAlso Now < deadline
-            Threading.Thread.Sleep(10)
-            answered = Messages.Skip(logged).Where(Function(m) m.StartsWith("127.0.0.1 Command")).ToList
+    Protected Function Answers(count As Integer) As List(Of String)
+        Dim result As New List(Of String)
+        Dim answer As String = Nothing
+        Do While result.Count < count AndAlso commandAnswers.TryTake(answer, 10000)
+            result.Add(answer)
         Loop
-        Return answered
+        Return result
     End Function
 
     Protected Function Show(pres As Microsoft.Office.Interop.PowerPoint.Presentation) As Integer

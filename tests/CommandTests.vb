@@ -126,12 +126,10 @@ Public Class CommandTests
     Public Sub TcpTakesACommandPerLine()
         Dim pres = Host.Presentations.Open(Deck)
         pres.SlideShowSettings.Run()
-        Dim logged = Messages.Count
-
         Using tcp As New Net.Sockets.TcpClient("127.0.0.1", networkListener.TcpPort)
             Dim lines = Text.Encoding.UTF8.GetBytes("NEXT" & vbLf & "GO 4" & vbLf)
             tcp.GetStream().Write(lines, 0, lines.Length)
-            Assert.Equal({"127.0.0.1 Command: NEXT - done", "127.0.0.1 Command: GOx 4 - done"}, Answers(logged, 2))
+            Assert.Equal({"127.0.0.1 Command: NEXT - done", "127.0.0.1 Command: GOx 4 - done"}, Answers(2))
         End Using
         Assert.Equal(4, Show(pres))
     End Sub

@@ -48,9 +48,19 @@ Namespace Microsoft.VisualStudio.Tools.Applications.Runtime
         Private ReadOnly shows As New Windows.Forms.ListBox With {.Dock = Windows.Forms.DockStyle.Fill}
         Private WithEvents Refresher As New Windows.Forms.Timer With {.Interval = 500}
 
+        ''' <summary>
+        ''' As with the VSTO runtime, the add-in runs in an application domain of its own, which has no
+        ''' entry assembly.
+        ''' </summary>
         <STAThread>
         Public Shared Sub Main(args As String())
-            Windows.Forms.Application.Run(New HostWindow(args))
+            Dim domain = AppDomain.CreateDomain("PowerPoint", Nothing, AppDomain.CurrentDomain.SetupInformation)
+            domain.SetData("args", args)
+            domain.DoCallBack(AddressOf Run)
+        End Sub
+
+        Private Shared Sub Run()
+            Windows.Forms.Application.Run(New HostWindow(CType(AppDomain.CurrentDomain.GetData("args"), String())))
         End Sub
 
         Public Sub New(args As String())
