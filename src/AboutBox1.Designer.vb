@@ -67,7 +67,6 @@ Partial Class AboutBox1
         '
         'OKButton
         '
-        Me.OKButton.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.OKButton.Location = New System.Drawing.Point(277, 185)
         Me.OKButton.Name = "OKButton"
         Me.OKButton.Size = New System.Drawing.Size(75, 23)
