@@ -43,12 +43,14 @@ Partial Public Class Remote
         ' Modal: the ribbon is blocked until this dialog closes.
         Dim newForm As New dlgNetwork()
         newForm.ShowDialog()
+        newForm.Dispose()
 
     End Sub
 
     Private Sub btnAbout_Click(ByVal sender As System.Object, ByVal e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles btnAbout.Click
         Dim newForm As New AboutBox1()
         newForm.ShowDialog()
+        newForm.Dispose()
 
     End Sub
 End Class

@@ -327,7 +327,7 @@ Public NotInheritable Class ThisAddin
                 For Each showObject As SlideShowWindow In Application.SlideShowWindows
                     ConfirmationFlag = True
 
-                    If showObject.View.CurrentShowPosition <= showObject.Presentation.Slides.Count Then
+                    If showObject.View.CurrentShowPosition < showObject.Presentation.Slides.Count Then
                         showObject.View.Next()
                         AddLogEntry(e.IP & " Command: NEXT - done")
                     Else
@@ -406,7 +406,7 @@ Public NotInheritable Class ThisAddin
 
                 If GrabSlideOK Then
                     Dim currentSlide As Integer = gSlidePresentation.SlideShowWindow.View.CurrentShowPosition
-                    Dim ImageName As String = gSlidePresentation.FullName & "_slide[" & currentSlide & "]_export.png"
+                    Dim ImageName As String = gSlidePresentation.FullName & "_slide[" & currentSlide & "]_export.bmp"
 
                     Dim showDisplay As String = ""
                     If GetShowDisplay(showDisplay) Then
@@ -495,7 +495,7 @@ Public NotInheritable Class ThisAddin
         Dim notesStr As String = ""
 
         For Each shape As Shape In slide.NotesPage.Shapes
-            If shape.TextFrame.HasText Then notesStr += shape.TextFrame.TextRange.Text & vbCrLf
+            If shape.HasTextFrame AndAlso shape.TextFrame.HasText Then notesStr += shape.TextFrame.TextRange.Text & vbCrLf
         Next
 
         Return notesStr

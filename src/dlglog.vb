@@ -45,13 +45,15 @@ Public Class dlglog
     End Sub
 
     Private Sub dlgLog_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        ' The subscription lasts until btn_Close_Click removes it. Escape also closes through that
-        ' button.
+        ' The subscription lasts until the window closes, by any means.
         AddHandler Globals.ThisAddin.Log.LogChanged, AddressOf LogChanged
         PopulateTextbox()
     End Sub
     Private Sub btn_Close_Click(sender As Object, e As EventArgs) Handles btn_Close.Click
         RemoveHandler Globals.ThisAddin.Log.LogChanged, AddressOf LogChanged
         Me.Close()
+    End Sub
+    Private Sub dlgLog_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
+        RemoveHandler Globals.ThisAddin.Log.LogChanged, AddressOf LogChanged
     End Sub
 End Class

@@ -20,10 +20,8 @@ Public Class CommandTests
         Assert.Equal(1, Show(pres))
 
         pres.SlideShowWindow.View.GotoSlide(4)
-        Send("NEXT")
-        Assert.Equal(5, Show(pres))
         Assert.Equal("127.0.0.1 Command: NEXT - ignored - [/SHOWS/DECK.PPTX] at end of deck", Send("NEXT"))
-        Assert.Equal(5, Show(pres))
+        Assert.Equal(4, Show(pres))
     End Sub
 
     <Fact>
@@ -140,10 +138,10 @@ Public Class CommandTests
         Dim pres = Host.Presentations.Open(Deck)
         pres.SlideShowSettings.Run()
         pres.SlideShowWindow.View.GotoSlide(2)
-        IO.File.Delete("/SHOWS/DECK.PPTX_slide[2]_export.png")
+        IO.File.Delete("/SHOWS/DECK.PPTX_slide[2]_export.bmp")
 
         Assert.Equal("127.0.0.1 Command: SETBG  - done", Send("SETBG"))
-        Using image = Drawing.Image.FromFile("/SHOWS/DECK.PPTX_slide[2]_export.png")
+        Using image = Drawing.Image.FromFile("/SHOWS/DECK.PPTX_slide[2]_export.bmp")
             Dim width = Windows.Forms.Screen.PrimaryScreen.Bounds.Width
             Assert.Equal({width, CInt(width / (960 / 540))}, {image.Width, image.Height})
         End Using

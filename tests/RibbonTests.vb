@@ -15,26 +15,28 @@ Public Class RibbonTests
     End Property
 
     ''' <summary>
-    ''' Presses a button whose dialog is modal; the dialog is closed once it shows, and returned.
+    ''' Presses a button whose dialog is modal; the dialog is read once it shows, then closed.
     ''' </summary>
-    Private Shared Function ClickForDialog(Of T As Windows.Forms.Form)(button As Microsoft.Office.Tools.Ribbon.RibbonButton) As T
-        Dim shown As T = Nothing
+    Private Shared Function ClickForDialog(Of T As Windows.Forms.Form, R)(button As Microsoft.Office.Tools.Ribbon.RibbonButton, read As Func(Of T, R)) As R
+        Dim result As R = Nothing
         Using timer As New Windows.Forms.Timer With {.Interval = 50}
             AddHandler timer.Tick, Sub()
-                                       shown = Windows.Forms.Application.OpenForms.OfType(Of T).FirstOrDefault
-                                       shown?.Close()
+                                       Dim shown = Windows.Forms.Application.OpenForms.OfType(Of T).FirstOrDefault
+                                       If shown Is Nothing Then Return
+                                       result = read(shown)
+                                       shown.Close()
                                    End Sub
             timer.Start()
             button.PerformClick()
         End Using
-        Return shown
+        Return result
     End Function
 
     <Fact>
     Public Sub AboutShowsTheVersion()
-        Dim about = ClickForDialog(Of AboutBox1)(Ribbon.btnAbout)
+        Dim version = ClickForDialog(Ribbon.btnAbout, Function(about As AboutBox1) about.LabelVersion.Text)
 
-        Assert.Equal("Version " & GetType(ThisAddin).Assembly.GetName.Version.ToString, about.LabelVersion.Text)
+        Assert.Equal("Version " & GetType(ThisAddin).Assembly.GetName.Version.ToString, version)
     End Sub
 
     <Fact>
@@ -52,9 +54,8 @@ Public Class RibbonTests
 
     <Fact>
     Public Sub NetworkShowsATabPerAddress()
-        Dim network = ClickForDialog(Of dlgNetwork)(Ribbon.btn_Network)
-        Dim pages = network.Panel1.Controls.OfType(Of Windows.Forms.TabControl).Single.TabPages.Cast(Of Windows.Forms.TabPage)
+        Dim pages = ClickForDialog(Ribbon.btn_Network, Function(network As dlgNetwork) network.Panel1.Controls.OfType(Of Windows.Forms.TabControl).Single.TabPages.Cast(Of Windows.Forms.TabPage).Select(Function(page) page.Text & " " & page.Controls(3).Text).ToArray)
 
-        Assert.Equal(dlgNetwork.GetIPV4.Select(Function(ip) ip.Name & " " & ip.IP.ToString), pages.Select(Function(page) page.Text & " " & page.Controls(3).Text))
+        Assert.Equal(dlgNetwork.GetIPV4.Select(Function(ip) ip.Name & " " & ip.IP.ToString), pages)
     End Sub
 End Class

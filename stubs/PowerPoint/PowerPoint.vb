@@ -120,7 +120,9 @@ Namespace Microsoft.Office.Interop.PowerPoint
                     If notes IsNot Nothing Then
                         For Each shape As P.Shape In notes.NotesSlide.Descendants(Of P.Shape)
                             Dim text = If(shape.TextBody Is Nothing, "", String.Join(vbCr, shape.TextBody.Elements(Of DocumentFormat.OpenXml.Drawing.Paragraph).Select(Function(paragraph) paragraph.InnerText)))
-                            slide.NotesPage.Shapes.Add(New Shape With {.TextFrame = New TextFrame With {.TextRange = New TextRange With {.Text = text}}})
+                            Dim placeholder = shape.NonVisualShapeProperties.ApplicationNonVisualDrawingProperties.PlaceholderShape
+                            Dim slideImage = placeholder IsNot Nothing AndAlso placeholder.Type IsNot Nothing AndAlso placeholder.Type.Value = P.PlaceholderValues.SlideImage
+                            slide.NotesPage.Shapes.Add(New Shape With {.Frame = If(slideImage, Nothing, New TextFrame With {.TextRange = New TextRange With {.Text = text}})})
                         Next
                     End If
                     Slides.Add(slide)
@@ -187,7 +189,23 @@ Namespace Microsoft.Office.Interop.PowerPoint
     End Class
 
     Public Class Shape
-        Public Property TextFrame As TextFrame
+        Friend Frame As TextFrame
+
+        Public ReadOnly Property HasTextFrame As MsoTriState
+            Get
+                Return If(Frame Is Nothing, MsoTriState.msoFalse, MsoTriState.msoTrue)
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Throws for a shape with no text frame, such as the notes page's slide image.
+        ''' </summary>
+        Public ReadOnly Property TextFrame As TextFrame
+            Get
+                If Frame Is Nothing Then Throw New InvalidOperationException("This shape does not have a text frame.")
+                Return Frame
+            End Get
+        End Property
     End Class
 
     Public Class TextFrame
