@@ -80,9 +80,9 @@ Public NotInheritable Class ThisAddin
 
         If e.Filename <> "" Then 'as there is a filename in the command go attempt to open the presentation
 
-            Dim valid As Boolean
+            Dim rooted As Boolean
             Try
-                valid = Path.IsPathRooted(e.Filename)
+                rooted = Path.IsPathRooted(e.Filename)
 
             Catch ArgEx As ArgumentException
                 ConfirmationFlag = True
@@ -93,7 +93,7 @@ Public NotInheritable Class ThisAddin
 
             End Try
 
-            If Not valid Then
+            If Not rooted Then
                 e.Filename = My.Computer.FileSystem.SpecialDirectories.MyDocuments.ToUpper & "\" & e.Filename
             End If
 
