@@ -132,7 +132,7 @@ Public NotInheritable Class ThisAddin
                     For CloseAll As Integer = Application.Presentations.Count To 1 Step -1
                         ConfirmationFlag = True
 
-                        If Application.Presentations(CloseAll).Saved <> 0 Then
+                        If Application.Presentations(CloseAll).Saved <> MsoTriState.msoFalse Then
                             AddLogEntry(e.IP & " Command: CLOSE - done [" & Application.Presentations(CloseAll).FullName & "]")
                             Application.Presentations(CloseAll).Close()
                         Else
