@@ -207,8 +207,6 @@ Public NotInheritable Class ThisAddin
                 If e.Filename = "" Then 'No file specified - run current presentation start slideshow
                     If Application.Presentations.Count > 0 Then 'make we have something to work with + set confirmation flag = TRUE
                         If Application.SlideShowWindows.Count = 0 Then ' and we not already running anything  - can be NONE else will already be running
-                            Dim currentSlide As Slide = Application.ActiveWindow.View.Slide
-
                             Application.ActiveWindow.Presentation.SlideShowSettings.Run()
                             AddLogEntry(e.IP & " Command: RUN - done - lone")
 
@@ -526,10 +524,8 @@ Public NotInheritable Class ThisAddin
 
         display = ""
 
-        'get PowerPoint version and suffix
-        Dim ProductcodeString As String = Application.ProductCode.ToString
-        Dim PPTversion As Integer = Convert.ToInt32(Decimal.Parse(ProductcodeString.Substring(3, 2)))
-        Dim PPTsuffix As Boolean = ProductcodeString.Substring(20, 1) = "1"
+        'get PowerPoint version
+        Dim PPTversion As Integer = Integer.Parse(Application.ProductCode.Substring(3, 2))
 
         Try
             If My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\Microsoft\Office\" & PPTversion & ".0\PowerPoint\Options", "DisplayMonitor", Nothing) Is Nothing Then
