@@ -29,15 +29,14 @@ Public Class dlgNetwork
 
     End Function
 
-    Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_Close.Click
+    Private Sub btn_Close_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_Close.Click
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Close()
     End Sub
 
     Private Sub dlgNetwork_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Dim networks As New List(Of IPProperties)
         ' GetIPV4 never returns Nothing, so the Count check below is always valid.
-        networks = GetIPV4()
+        Dim networks As List(Of IPProperties) = GetIPV4()
         ' With no addresses, Panel1 shows only this label and no tab control is created.
         If networks.Count = 0 Then
             Dim tlabel As New Label
