@@ -3,7 +3,7 @@ Partial Public Class Remote
     ''' The designer always sets the label to Enabled, so sync it with the real listener state on
     ''' load.
     ''' </summary>
-    Private Sub Ribbon1_Load(ByVal sender As System.Object, ByVal e As Microsoft.Office.Tools.Ribbon.RibbonUIEventArgs) Handles MyBase.Load
+    Private Sub Remote_Load(ByVal sender As System.Object, ByVal e As Microsoft.Office.Tools.Ribbon.RibbonUIEventArgs) Handles MyBase.Load
         Update_btn_Enable()
     End Sub
 

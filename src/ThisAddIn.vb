@@ -57,7 +57,7 @@ Public NotInheritable Class ThisAddin
         Status_Listener_Enabled = True
         My.Settings.enableAtStartup = True
         My.Settings.Save()
-        Globals.Ribbons.Ribbon1.Update_btn_Enable()
+        Globals.Ribbons.Remote.Update_btn_Enable()
 
     End Sub
 
@@ -66,7 +66,7 @@ Public NotInheritable Class ThisAddin
         Status_Listener_Enabled = False
         My.Settings.enableAtStartup = False
         My.Settings.Save()
-        Globals.Ribbons.Ribbon1.Update_btn_Enable()
+        Globals.Ribbons.Remote.Update_btn_Enable()
     End Sub
 #End Region
 

@@ -11,9 +11,8 @@ Friend NotInheritable Class ThisRibbonCollection
     Inherits Microsoft.Office.Tools.Ribbon.RibbonCollectionBase
 
     <Global.System.Diagnostics.DebuggerNonUserCodeAttribute()> _
-    Friend ReadOnly Property Ribbon1() As Remote
+    Friend ReadOnly Property Remote() As Remote
         Get
-            ' The property is named Ribbon1, but it returns the Remote ribbon instance.
             Return Me.GetRibbon(Of Remote)()
         End Get
     End Property

@@ -10,7 +10,7 @@ Public Class RibbonTests
 
     Private ReadOnly Property Ribbon As Remote
         Get
-            Return Remote_Show_Control.Globals.Ribbons.Ribbon1
+            Return Remote_Show_Control.Globals.Ribbons.Remote
         End Get
     End Property
 

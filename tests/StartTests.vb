@@ -22,7 +22,7 @@ Public Class StartTests
     <Fact>
     Public Sub EnableButtonTogglesListenerAndSavesSetting()
         Start(listening:=True)
-        Dim button = Remote_Show_Control.Globals.Ribbons.Ribbon1.btn_Enable
+        Dim button = Remote_Show_Control.Globals.Ribbons.Remote.btn_Enable
 
         button.PerformClick()
         Remote_Show_Control.My.MySettings.Default.Reload()
